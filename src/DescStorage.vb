@@ -23,4 +23,27 @@ Module DescStorage
         Next
         sw.Close()
     End Sub
+    ''' <summary>
+    ''' Reads what saveDesc writes, in its order: the version line is skipped, the watch path set,
+    ''' and each entry stored under its path. Nothing happens when desc.dat does not exist.
+    ''' </summary>
+    Public Sub loadDesc(ByVal list As Hashtable)
+        If Not File.Exists(DESC_FILE_NAME) Then Exit Sub
+        Dim sr As New StreamReader(DESC_FILE_NAME)
+        sr.ReadLine()
+        watchPath = sr.ReadLine()
+        sr.ReadLine()
+        While sr.Peek() <> -1
+            Dim v As New ClsFileDesc(sr.ReadLine(), Nothing)
+            v.action = CInt(sr.ReadLine())
+            v.desc = sr.ReadLine()
+            v.systemTag = CInt(sr.ReadLine())
+            v.tag = sr.ReadLine()
+            v.actionDate = New DateTime(CLng(sr.ReadLine()))
+            v.addedDate = New DateTime(CLng(sr.ReadLine()))
+            sr.ReadLine()
+            list(v.path) = v
+        End While
+        sr.Close()
+    End Sub
 End Module
