@@ -37,10 +37,8 @@ Public Class Form1
         LogicLevel.directoryRefresh(LowLevel.watchPath)
         LogicLevel.checkAction()
         lastCheckDate = Today
-        LogicLevel.refreshTag()
         Explorer.init(ListView1)
-        showTagList()
-        showList()
+        refreshTags()
         Timer1.Start()
     End Sub
 
