@@ -11,7 +11,8 @@ Public Class ClsWatcher
         Public path As String
     End Class
     ''' <summary>
-    ''' Shared, so every instance feeds the same queues and flag.
+    ''' Shared, so every instance feeds the same queues and flag. Each queue is locked while it is
+    ''' used, since the handlers run on the watcher's threads.
     ''' </summary>
     Public Shared createList As New Queue(Of String)
     Public Shared deleteList As New Queue(Of String)
@@ -35,11 +36,15 @@ Public Class ClsWatcher
         watcher.EnableRaisingEvents = True
     End Sub
     Private Shared Sub OnCreated(ByVal source As Object, ByVal e As FileSystemEventArgs)
-        createList.Enqueue(e.FullPath)
+        SyncLock createList
+            createList.Enqueue(e.FullPath)
+        End SyncLock
         changed = True
     End Sub
     Private Shared Sub OnDeleted(ByVal source As Object, ByVal e As FileSystemEventArgs)
-        deleteList.Enqueue(e.FullPath)
+        SyncLock deleteList
+            deleteList.Enqueue(e.FullPath)
+        End SyncLock
         changed = True
     End Sub
     Private Shared Sub OnRenamed(ByVal source As Object, ByVal e As RenamedEventArgs)
@@ -47,7 +52,9 @@ Public Class ClsWatcher
         r = New RenameType()
         r.oldPath = e.OldFullPath
         r.path = e.FullPath
-        renameList.Enqueue(r)
+        SyncLock renameList
+            renameList.Enqueue(r)
+        End SyncLock
         changed = True
     End Sub
 End Class

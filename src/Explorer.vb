@@ -46,6 +46,7 @@ Module Explorer
     Private Declare Auto Function SHGetFileInfo Lib "shell32.dll" (ByVal pszPath As String, _
      ByVal dwFileAttributes As Integer, ByRef psfi As SHFILEINFO, _
      ByVal cbFileInfo As Integer, ByVal uFlags As Integer) As IntPtr
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
 
     Private Const SHGFI_ICON As Integer = 256 ' get icon
     Private Const SHGFI_SMALLICON As Integer = 1 ' get small icon
@@ -65,7 +66,7 @@ Module Explorer
 
     Private Structure fileItemInfo
         Public lastWriteTime As DateTime
-        Public fileLen As Integer
+        Public fileLen As Long
         Public ext As String
         Public isDir As Boolean
     End Structure
@@ -156,7 +157,8 @@ Module Explorer
         listview1.Items.Clear()
         listview1.AutoArrange = False
 
-        ' Add the previously created array of items
+        ' Add the previously created array of items, without the slots of paths that failed
+        ReDim Preserve itemsArray(itemCount - 1)
         If itemCount > 0 Then listview1.Items.AddRange(itemsArray)
         listview1.EndUpdate()
 
@@ -194,6 +196,8 @@ Module Explorer
 
             ' Copy icon into ImageList
             fileIconList.Images.Add(key, iconTmp.ToBitmap())
+            ' The shell's icon handle is ours to free once the bitmap is copied.
+            DestroyIcon(shinfo.hIcon)
         Catch
         End Try
     End Sub

@@ -52,16 +52,22 @@ Public Class Form1
     Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Timer1.Tick
         If ClsWatcher.changed Then
             ClsWatcher.changed = False
-            While ClsWatcher.createList.Count > 0
-                Dim path As String = ClsWatcher.createList.Dequeue()
-                LogicLevel.addFile(path, CInt(LowLevel.checkDirectory(path)))
-            End While
-            While ClsWatcher.deleteList.Count > 0
-                LogicLevel.attemptRemoveFile(ClsWatcher.deleteList.Dequeue())
-            End While
-            While ClsWatcher.renameList.Count > 0
-                LogicLevel.renameFile(ClsWatcher.renameList.Dequeue())
-            End While
+            SyncLock ClsWatcher.createList
+                While ClsWatcher.createList.Count > 0
+                    Dim path As String = ClsWatcher.createList.Dequeue()
+                    LogicLevel.addFile(path, CInt(LowLevel.checkDirectory(path)))
+                End While
+            End SyncLock
+            SyncLock ClsWatcher.deleteList
+                While ClsWatcher.deleteList.Count > 0
+                    LogicLevel.attemptRemoveFile(ClsWatcher.deleteList.Dequeue())
+                End While
+            End SyncLock
+            SyncLock ClsWatcher.renameList
+                While ClsWatcher.renameList.Count > 0
+                    LogicLevel.renameFile(ClsWatcher.renameList.Dequeue())
+                End While
+            End SyncLock
             refreshTags()
         End If
         If Explorer.requireRefresh Then
@@ -194,7 +200,7 @@ Public Class Form1
             Dim b As ListViewItem.ListViewSubItem = CType(y, ListViewItem).SubItems(column)
             Select Case column
                 Case 2
-                    Return order * CInt(a.Tag).CompareTo(CInt(b.Tag))
+                    Return order * CLng(a.Tag).CompareTo(CLng(b.Tag))
                 Case 3
                     Return order * CLng(a.Tag).CompareTo(CLng(b.Tag))
                 Case Else

@@ -19,6 +19,22 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub FilesArrivingWhileTheTimerDrainsAreAllListed()
+        Dim watch As String = newFolder()
+        Dim form As Form1 = startForm(watch)
+        Dim writer As New Threading.Thread(Sub()
+                                               For i As Integer = 1 To 3000
+                                                   newFile(watch, i & ".txt")
+                                                   Threading.Thread.Sleep(1)
+                                               Next
+                                           End Sub)
+        writer.Start()
+
+        Assert.True(waitFor(Function() rows(form).Count = 3000))
+        form.Close()
+    End Sub
+
+    <Fact>
     Public Sub TimerDrainsQueuedRenames()
         Dim watch As String = newFolder()
         Dim a As String = newFile(watch, "a.txt")
@@ -142,13 +158,17 @@ Public Class Form1Tests
         Dim watch As String = newFolder()
         Dim big As String = newFile(watch, "a.bin", 1000)
         Dim small As String = newFile(watch, "b.bin", 900)
+        Dim huge As String = newFile(watch, "c.bin")
+        Using stream As New FileStream(huge, FileMode.Open)
+            stream.SetLength(3L * 1024 * 1024 * 1024)
+        End Using
         Dim form As Form1 = startForm(watch)
         Dim clickHeader As MethodInfo = GetType(ListView).GetMethod("OnColumnClick", BindingFlags.NonPublic Or BindingFlags.Instance)
 
         clickHeader.Invoke(form.ListView1, New Object() {New ColumnClickEventArgs(2)})
-        Assert.Equal(New String() {small, big}, rows(form))
+        Assert.Equal(New String() {small, big, huge}, rows(form))
         clickHeader.Invoke(form.ListView1, New Object() {New ColumnClickEventArgs(2)})
-        Assert.Equal(New String() {big, small}, rows(form))
+        Assert.Equal(New String() {huge, big, small}, rows(form))
         form.Close()
     End Sub
 End Class
