@@ -199,9 +199,7 @@ Public Class Form1
             Dim a As ListViewItem.ListViewSubItem = CType(x, ListViewItem).SubItems(column)
             Dim b As ListViewItem.ListViewSubItem = CType(y, ListViewItem).SubItems(column)
             Select Case column
-                Case 2
-                    Return order * CLng(a.Tag).CompareTo(CLng(b.Tag))
-                Case 3
+                Case 2, 3
                     Return order * CLng(a.Tag).CompareTo(CLng(b.Tag))
                 Case Else
                     Return order * String.Compare(a.Text, b.Text)
