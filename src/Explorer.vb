@@ -31,7 +31,7 @@ Module Explorer
     ''' <summary>
     ''' Next index into workerTodoList for the worker. It returns to 0 after each pass.
     ''' </summary>
-    Private workerTodoPointer As Object = 0
+    Private workerTodoPointer As Integer = 0
 
     ' Indicates whether the calling code shold call Refresh() of our
     ' associated ListView control. The Background thread sets this flag
@@ -221,7 +221,7 @@ Module Explorer
     'get different key for exe,ico,others based on extension.
 
     Function getFileIconListKey(ByVal filepath As String) As String
-        Dim dotPos As Object = filepath.LastIndexOf(".")
+        Dim dotPos As Integer = filepath.LastIndexOf(".")
         If dotPos = -1 Then Return filepath
         Dim extension = filepath.Substring(dotPos + 1, filepath.Length - dotPos - 1)
         If String.Compare(extension, "exe", StringComparison.OrdinalIgnoreCase) = 0 Or String.Compare(extension, "ico", StringComparison.OrdinalIgnoreCase) = 0 Then
