@@ -168,7 +168,7 @@ Module Explorer
             ' A busy worker still sees the appended paths, because its loop rereads Count.
             If Not iconResolveWorker.IsBusy Then iconResolveWorker.RunWorkerAsync()
         End If
-        ' The above code will trigger BackgroundWorker1.DoWork(...)
+        ' The above code will trigger iconResolveWorker.DoWork(...)
     End Sub
 
     ' A helper to query an icon from the OS
@@ -203,7 +203,7 @@ Module Explorer
     End Sub
 
     ' The background thread procedure
-    Private Sub backgroundWorker1_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles iconResolveWorker.DoWork
+    Private Sub iconResolveWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles iconResolveWorker.DoWork
 
         Dim todoFile As String
         ' Count is read on every pass, so paths added while running are handled too.
