@@ -186,7 +186,7 @@ Module Explorer
             shinfo.szTypeName = New String(Chr(0), 80)
 
             ' ICON Or SMALLICON (257) puts a small icon handle into hIcon.
-            Dim hImg As IntPtr = SHGetFileInfo(strFileName, _
+            SHGetFileInfo(strFileName, _
              0, shinfo, _
              Marshal.SizeOf(shinfo), _
              SHGFI_ICON Or SHGFI_SMALLICON)
