@@ -54,8 +54,8 @@ Module LowLevel
     ''' </summary>
     Function CheckInstanceOfApp()
         Dim moduleName As String = Process.GetCurrentProcess().MainModule.ModuleName
-        Dim moduleName2 As String = Path.GetFileNameWithoutExtension(moduleName)
-        Dim processes() As Process = Process.GetProcessesByName(moduleName2)
+        Dim processName As String = Path.GetFileNameWithoutExtension(moduleName)
+        Dim processes() As Process = Process.GetProcessesByName(processName)
         If processes.Length > 1 Then
             Return False
         End If
